@@ -16,13 +16,15 @@ Namespace Passwordstate
       myConnection.Open()
 
       Dim myCommand As OleDbCommand = New OleDbCommand("UPDATE " & Table & " SET DocumentName = ?, DocumentDescription = ? WHERE (DocumentID = ?)", myConnection)
-      myCommand.Parameters.AddWithValue("DocumentName", DocumentName)
-      myCommand.Parameters.AddWithValue("DocumentDescription", Description)
-      myCommand.Parameters.AddWithValue("DocumentID", DocumentID)
-      myCommand.ExecuteNonQuery()
-
-      myCommand.Dispose()
-      myConnection.Dispose()
+      Try
+        myCommand.Parameters.AddWithValue("DocumentName", DocumentName)
+        myCommand.Parameters.AddWithValue("DocumentDescription", Description)
+        myCommand.Parameters.AddWithValue("DocumentID", DocumentID)
+        myCommand.ExecuteNonQuery()
+      Finally
+        myCommand.Dispose()
+        myConnection.Dispose()
+      End Try
     End Sub
   End Class
 End Namespace

@@ -49,7 +49,7 @@ Public Class passwords_documents_editdocument
 
 
   Sub PopulateFields()
-    Dim dataReader As OleDbDataReader
+    Dim dataReader As OleDbDataReader = Nothing
     Dim sql As String = ""
     Dim SecurityGroupID As Integer = 0
     Dim UserSecurityGroupID As String = ""
@@ -57,39 +57,40 @@ Public Class passwords_documents_editdocument
     Dim myConnection As OleDbConnection = New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
     Dim myCommand As OleDbCommand = New OleDbCommand(sql, myConnection)
     myConnection.Open()
+    Try
+      sql = "SELECT DocumentName, DocumentDescription "
 
-    sql = "SELECT DocumentName, DocumentDescription "
+      ' This flag picks the table here and the save path in SaveButton_Click, so both must read the
+      ' same flag to act on the same document.
+      If Request.QueryString("PasswordListDocument") Then
+        sql &= "FROM [PasswordListDocuments] "
+      Else
+        sql &= "FROM [PasswordDocuments] "
+      End If
 
-    ' This flag picks the table here and the save path in SaveButton_Click, so both must read the
-    ' same flag to act on the same document.
-    If Request.QueryString("PasswordListDocument") Then
-      sql &= "FROM [PasswordListDocuments] "
-    Else
-      sql &= "FROM [PasswordDocuments] "
-    End If
+      sql &= "WHERE (DocumentID = ?)"
 
-    sql &= "WHERE (DocumentID = ?)"
+      myCommand = New OleDbCommand(sql, myConnection)
+      ' OLE DB binds ? placeholders by position, not by the parameter name.
+      myCommand.Parameters.AddWithValue("DocumentID", Session("DocumentID"))
 
-    myCommand = New OleDbCommand(sql, myConnection)
-    ' OLE DB binds ? placeholders by position, not by the parameter name.
-    myCommand.Parameters.AddWithValue("DocumentID", Session("DocumentID"))
+      dataReader = myCommand.ExecuteReader
+      ' If no row matches, the text boxes keep their markup values; if several match, the last row
+      ' wins.
+      If dataReader.HasRows Then
 
-    dataReader = myCommand.ExecuteReader
-    ' If no row matches, the text boxes keep their markup values; if several match, the last row
-    ' wins.
-    If dataReader.HasRows Then
+        While dataReader.Read()
 
-      While dataReader.Read()
+          DocumentName.Text = dataReader("DocumentName").ToString
+          Description.Text = dataReader("DocumentDescription").ToString
 
-        DocumentName.Text = dataReader("DocumentName").ToString
-        Description.Text = dataReader("DocumentDescription").ToString
-
-      End While
-    End If
-
-    dataReader.Dispose()
-    myCommand.Dispose()
-    myConnection.Dispose()
+        End While
+      End If
+    Finally
+      dataReader?.Dispose()
+      myCommand.Dispose()
+      myConnection.Dispose()
+    End Try
   End Sub
 
 
@@ -116,30 +117,32 @@ Public Class passwords_documents_editdocument
       Dim myConnection2 As OleDbConnection = New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
       Dim myCommand2 As OleDbCommand = New OleDbCommand(sql, myConnection2)
       myConnection2.Open()
+      Dim dataReader2 As OleDbDataReader = Nothing
+      Try
+        sql = "SELECT Passwords.PasswordID, Passwords.Title, PasswordLists.PasswordList, Passwords.PasswordListID "
+        sql &= "FROM [Passwords] "
+        sql &= "INNER JOIN [PasswordLists] ON PasswordLists.PasswordListID = Passwords.PasswordListID "
+        sql &= "WHERE (Passwords.LinkID = ?)"
 
-      sql = "SELECT Passwords.PasswordID, Passwords.Title, PasswordLists.PasswordList, Passwords.PasswordListID "
-      sql &= "FROM [Passwords] "
-      sql &= "INNER JOIN [PasswordLists] ON PasswordLists.PasswordListID = Passwords.PasswordListID "
-      sql &= "WHERE (Passwords.LinkID = ?)"
+        myCommand2 = New OleDbCommand(sql, myConnection2)
+        myCommand2.Parameters.AddWithValue("LinkID", SessionLinkID)
 
-      myCommand2 = New OleDbCommand(sql, myConnection2)
-      myCommand2.Parameters.AddWithValue("LinkID", SessionLinkID)
+        dataReader2 = myCommand2.ExecuteReader
+        If dataReader2.HasRows Then
 
-      Dim dataReader2 As OleDbDataReader = myCommand2.ExecuteReader
-      If dataReader2.HasRows Then
+          While dataReader2.Read()
 
-        While dataReader2.Read()
+            ' One call per linked password, each with that password's own ID, list and title but the
+            ' same document ID and text.
+            Document.SavePasswordDocumentProperties(Session("DocumentID"), dataReader2("PasswordID"), dataReader2("PasswordListID"), dataReader2("Title"), dataReader2("PasswordList"), Description.Text, DocumentName.Text)
 
-          ' One call per linked password, each with that password's own ID, list and title but the
-          ' same document ID and text.
-          Document.SavePasswordDocumentProperties(Session("DocumentID"), dataReader2("PasswordID"), dataReader2("PasswordListID"), dataReader2("Title"), dataReader2("PasswordList"), Description.Text, DocumentName.Text)
-
-        End While
-      End If
-
-      dataReader2.Dispose()
-      myCommand2.Dispose()
-      myConnection2.Dispose()
+          End While
+        End If
+      Finally
+        dataReader2?.Dispose()
+        myCommand2.Dispose()
+        myConnection2.Dispose()
+      End Try
     Else
       Document.SavePasswordDocumentProperties(Session("DocumentID"), Session("PasswordID"), Session("PasswordListID"), Session("Title"), Session("PasswordList"), Description.Text, DocumentName.Text)
     End If

@@ -16,6 +16,6 @@ Namespace Telerik.Web.UI
   End Class
 
   Public Class RadAjaxPanel
-    Inherits WebControls.Panel
+    Inherits Control
   End Class
 End Namespace

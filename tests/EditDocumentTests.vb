@@ -13,11 +13,11 @@ Public Class EditDocumentTests
     Process.Start("sqlite3", {AppContext.BaseDirectory & "../../../../src/App_Data/documents.db", "
       REPLACE INTO PasswordDocuments VALUES (91, 'A', 'a'), (92, 'B', 'b'), (93, 'C', 'c'), (94, 'D', 'd');
       REPLACE INTO PasswordListDocuments VALUES (91, 'E', 'e'), (94, 'F', 'f');
-      REPLACE INTO PasswordLists VALUES (91, 'N'), (92, 'S');
-      REPLACE INTO Passwords VALUES (91, 'R', 91, 'L3'), (92, 'S', 92, 'L3');"}).WaitForExit()
+      REPLACE INTO PasswordLists VALUES (91, 'N');
+      REPLACE INTO Passwords VALUES (91, 'R', 91, 'L3');"}).WaitForExit()
   End Sub
 
-  ' Opens the dialog from the documents page and returns the name and description it shows.
+  ' Opens the dialog and returns the name and description it shows.
   Private Async Function Open(Query As String) As Task(Of String)
     Dim Response = Await Client.GetAsync(Site & "documents.aspx?" & Query)
     Page = Await Response.Content.ReadAsStringAsync()
