@@ -51,8 +51,6 @@ Public Class passwords_documents_editdocument
   Sub PopulateFields()
     Dim dataReader As OleDbDataReader = Nothing
     Dim sql As String = ""
-    Dim SecurityGroupID As Integer = 0
-    Dim UserSecurityGroupID As String = ""
 
     Dim myConnection As OleDbConnection = New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
     Dim myCommand As OleDbCommand = New OleDbCommand(sql, myConnection)
@@ -108,8 +106,6 @@ Public Class passwords_documents_editdocument
   ''' </summary>
   Sub SavePasswordDocumentProperties()
     Dim sql As String = ""
-    Dim SecurityGroupID As Integer = 0
-    Dim UserSecurityGroupID As String = ""
     Dim SessionLinkID As String = Convert.ToString(Session("LinkID"))
 
     ' An empty or missing link ID falls through to the single-password save below.
