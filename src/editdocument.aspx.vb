@@ -145,9 +145,9 @@ Public Class passwords_documents_editdocument
 
     ' The startup script runs in the browser after this postback and closes the dialog and
     ' refreshes its caller.
-    Dim sb As String = "CloseAndRebind('Document successfully updated.');"
+    Dim script As String = "CloseAndRebind('Document successfully updated.');"
 
-    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", sb.ToString, True)
+    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", script, True)
   End Sub
 
   ''' <summary>
@@ -157,9 +157,9 @@ Public Class passwords_documents_editdocument
 
     Document.SavePasswordListDocumentProperties(Session("DocumentID"), Session("PasswordListID"), Session("PasswordList"), Description.Text, DocumentName.Text, Request.QueryString("Folder"))
 
-    Dim sb As String = "CloseAndRebind('Document successfully updated.');"
+    Dim script As String = "CloseAndRebind('Document successfully updated.');"
 
-    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", sb.ToString, True)
+    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", script, True)
   End Sub
 
 End Class
