@@ -2,7 +2,7 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' The jobs, through the documents page of the app that ./start serves.
+' Opening, saving and an expired session, through the documents page of the app that ./start serves.
 Public Class EditDocumentTests
   Private ReadOnly Site As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("PORT"), "8080") & "/"
   Private ReadOnly Client As New HttpClient()
